@@ -1,0 +1,41 @@
+Public Class MultiLineTextBox
+
+    ''' <summary>
+    ''' Single-line height, used both as the height of one line and as the height restored on focus
+    ''' loss.
+    ''' </summary>
+    Private OriginalHeight As Integer = Me.Size.Height()
+    Private Expanded As Boolean = False
+
+    Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
+        If Not Expanded Then
+            Dim FontInPoints As Integer = CInt(Me.Font.Size())
+            ' Rough line count. For example, 40 characters at 9 points in a width of 100 gives
+            ' 3.6, which is capped at 3 with a scroll bar, so the box becomes 4 lines high.
+            Dim CharsPerLine As Single = Me.TextLength * Me.Font.Size() / Me.Width()
+            If CharsPerLine > 1 Then
+                Me.Multiline = True
+                Me.WordWrap = True
+                If CharsPerLine > 3 Then
+                    CharsPerLine = 3
+                    Me.ScrollBars = ScrollBars.Vertical
+                End If
+                Me.Size = New System.Drawing.Size(Me.Width(), OriginalHeight * Int(CharsPerLine + 1))
+                Expanded = True
+            End If
+        End If
+        MyBase.OnGotFocus(e)
+    End Sub
+
+    Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
+        If Expanded Then
+            Me.Multiline = False
+            Me.WordWrap = False
+            Me.ScrollBars = ScrollBars.None
+            Me.Size = New System.Drawing.Size(Me.Width(), OriginalHeight)
+            Expanded = False
+        End If
+        MyBase.OnLostFocus(e)
+    End Sub
+
+End Class
