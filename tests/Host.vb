@@ -26,7 +26,7 @@ Friend Module Host
     End Function
 
     Sub Raise(ByVal ctl As Control, ByVal handler As String, ByVal e As EventArgs)
-        GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {e})
+        ctl.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {e})
     End Sub
 
     ''' <summary>Presses a key; returns True when the control swallowed it.</summary>
