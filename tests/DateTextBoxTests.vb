@@ -1,3 +1,15 @@
+Friend Module DateEntries
+    ''' <summary>Each entry must pass validation, leaving its error code, its text and no date.</summary>
+    Sub ExpectErrors(ByVal box As Object, ByVal cases As Dictionary(Of String, Integer))
+        For Each entry In cases
+            Assert.True(Enter(box, entry.Key))
+            Assert.Equal(entry.Value, CInt(box.ErrorCode))
+            Assert.Equal(entry.Key, CStr(box.Text))
+            Assert.Equal(New Date(1900, 1, 1), CDate(box.DateValue))
+        Next
+    End Sub
+End Module
+
 Public Class DateTextBoxTests
     Private ReadOnly Year24 As Integer = TwoDigitYear(24)
 
@@ -51,13 +63,7 @@ Public Class DateTextBoxTests
         Dim raised As Integer
         AddHandler box.DateConversionError, Sub() raised += 1
         Using Shown(box)
-            Dim cases As New Dictionary(Of String, Integer) From {{"1324", -3}, {"311324", -4}, {"31/13/2024", -5}, {"31/12", -6}}
-            For Each entry In cases
-                Assert.True(Enter(box, entry.Key))
-                Assert.Equal(entry.Value, box.ErrorCode)
-                Assert.Equal(entry.Key, box.Text)
-                Assert.Equal(New Date(1900, 1, 1), box.DateValue)
-            Next
+            ExpectErrors(box, New Dictionary(Of String, Integer) From {{"1324", -3}, {"311324", -4}, {"31/13/2024", -5}, {"31/12", -6}})
             Assert.Equal(4, raised)
             box.EnforceValidDate = True
             Assert.False(Enter(box, "31/13/2024"))
@@ -152,13 +158,7 @@ Public Class ExpiryDateTextBoxTests
         Dim raised As Integer
         AddHandler box.DateConversionError, Sub() raised += 1
         Using Shown(box)
-            Dim cases As New Dictionary(Of String, Integer) From {{"ab", -2}, {"1324", -3}, {"311324", -4}, {"no such date", -5}}
-            For Each entry In cases
-                Assert.True(Enter(box, entry.Key))
-                Assert.Equal(entry.Value, box.ErrorCode)
-                Assert.Equal(entry.Key, box.Text)
-                Assert.Equal(New Date(1900, 1, 1), box.DateValue)
-            Next
+            ExpectErrors(box, New Dictionary(Of String, Integer) From {{"ab", -2}, {"1324", -3}, {"311324", -4}, {"no such date", -5}})
             Assert.Equal(4, raised)
         End Using
     End Sub

@@ -1,7 +1,6 @@
-Public Class NumericTextBoxTests
-    <Fact>
-    Public Sub KeysLetOnlyANumberThrough()
-        Dim box As New NumericTextBox()
+Friend Module NumberKeys
+    ''' <summary>Digits, backspace, one decimal point and one sign pass; letters, and space unless allowed, do not.</summary>
+    Sub ExpectNumberKeys(ByVal box As Object)
         Using Shown(box)
             Assert.False(Press(box, "7"c))
             Assert.False(Press(box, "."c))
@@ -15,6 +14,13 @@ Public Class NumericTextBoxTests
             box.AllowSpace = True
             Assert.False(Press(box, " "c))
         End Using
+    End Sub
+End Module
+
+Public Class NumericTextBoxTests
+    <Fact>
+    Public Sub KeysLetOnlyANumberThrough()
+        ExpectNumberKeys(New NumericTextBox())
     End Sub
 
     <Fact>
@@ -56,18 +62,7 @@ End Class
 Public Class DecimalTextBoxTests
     <Fact>
     Public Sub KeysLetOnlyANumberThrough()
-        Dim box As New DecimalTextBox()
-        Using Shown(box)
-            Assert.False(Press(box, "7"c))
-            Assert.False(Press(box, ChrW(8)))
-            Assert.True(Press(box, "a"c))
-            box.Text = "-1.5"
-            Assert.True(Press(box, "."c))
-            Assert.True(Press(box, "-"c))
-            Assert.True(Press(box, " "c))
-            box.AllowSpace = True
-            Assert.False(Press(box, " "c))
-        End Using
+        ExpectNumberKeys(New DecimalTextBox())
     End Sub
 
     <Fact>
