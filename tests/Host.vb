@@ -1,7 +1,3 @@
-Imports System.Globalization
-Imports System.Reflection
-Imports System.Threading
-
 ' The controls share one message loop under Mono, so the tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
