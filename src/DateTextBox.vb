@@ -279,9 +279,9 @@ Public Class DateTextBox
                         End Try
                     End If
 
-                ElseIf mDelimiter <> "" Then
+                Else
                     ' The entry must split into exactly three parts on the configured delimiter,
-                    ' or it fails with -6.
+                    ' or it fails with -6. With no delimiter it stays one part and always fails.
                     aryDate = Split(strText, mDelimiter)
                     If aryDate.Length <> 3 Then
                         mErrorCode = -6

@@ -111,7 +111,7 @@ Public Class DateTextBox2
                     mErrorCode = -5
                     mErrorMsg = strText & " cannot be converted to a valid date." & vbCrLf & vbCrLf & _
                                 "Please specify dates in the form such as """ & _
-                                Format("2011-12-31", mDateFormat) & _
+                                Format(#12/31/2011#, mDateFormat) & _
                                 """ for 31 December 2011."
                     OnDateConversionError(New System.EventArgs)
                     ' Unlike DateTextBox, a rejected entry is left in the box, and only focus is

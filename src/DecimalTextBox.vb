@@ -42,8 +42,9 @@ Public Class DecimalTextBox
     End Property
 
     ''' <summary>
-    ''' Digits, the group separator and backspace always pass, and only one decimal separator and
-    ''' one negative sign may be in the text. Every other key is swallowed. Separators come from the
+    ''' Digits, the group separator, backspace and the select-all, copy, paste and cut shortcuts
+    ''' always pass, and only one decimal separator and one negative sign may be in the text, a
+    ''' selected one being replaced. Every other key is swallowed. Separators come from the
     ''' current culture, so they follow regional settings.
     ''' </summary>
     Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
@@ -62,15 +63,17 @@ Public Class DecimalTextBox
             Exit Sub
         ElseIf KeyString.Equals(decimalSeparator) Then
             index = Me.Text.IndexOf(decimalSeparator)
-            If index >= 0 Then
+            If index >= 0 AndAlso Me.SelectedText.IndexOf(decimalSeparator) < 0 Then
                 e.Handled = True
             End If
         ElseIf KeyString.Equals(negativeSign) Then
-            If Me.Text.IndexOf(negativeSign) >= 0 Then
+            If Me.Text.IndexOf(negativeSign) >= 0 AndAlso Me.SelectedText.IndexOf(negativeSign) < 0 Then
                 e.Handled = True
             End If
         Else
             If e.KeyChar = vbBack Then
+                Exit Sub
+            ElseIf e.KeyChar = ChrW(1) OrElse e.KeyChar = ChrW(3) OrElse e.KeyChar = ChrW(22) OrElse e.KeyChar = ChrW(24) Then
                 Exit Sub
             ElseIf m_AllowSpace AndAlso groupSeparator <> " " AndAlso e.KeyChar = " "c Then
                 Exit Sub

@@ -1,14 +1,15 @@
 Public Class MultiLineTextBox
 
     ''' <summary>
-    ''' Single-line height, used both as the height of one line and as the height restored on focus
-    ''' loss.
+    ''' Single-line height, taken again as focus arrives, after the font and size are set, and used
+    ''' both as the height of one line and as the height restored on focus loss.
     ''' </summary>
     Private OriginalHeight As Integer = Me.Size.Height()
     Private Expanded As Boolean = False
 
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         If Not Expanded Then
+            OriginalHeight = Me.Size.Height()
             Dim FontInPoints As Integer = CInt(Me.Font.Size())
             ' Rough line count. For example, 40 characters at 9 points in a width of 100 gives
             ' 3.6, which is capped at 3 with a scroll bar, so the box becomes 4 lines high.

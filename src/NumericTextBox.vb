@@ -126,16 +126,18 @@ Partial Public Class NumericTextBox
         If KeyText.Equals(GroupSeparator) Then Exit Sub
 
         ' Only one decimal separator is accepted. A second one is rejected while the text already
-        ' contains one.
+        ' contains one outside the selection that the key replaces.
         If KeyText.Equals(DecimalSeparator) Then
             cursor_pos = Me.Text.IndexOf(DecimalSeparator)
-            If cursor_pos >= 0 Then e.Handled = True
+            If cursor_pos >= 0 AndAlso Me.SelectedText.IndexOf(DecimalSeparator) < 0 Then e.Handled = True
         ElseIf KeyText.Equals(NegativeSign) Then
-            ' The sign is accepted once, in any position. Whether negatives are allowed at all is
-            ' decided only in Validating.
-            If Me.Text.IndexOf(NegativeSign) >= 0 Then e.Handled = True
+            ' The sign is accepted once, in any position, and replaces a selected one. Whether
+            ' negatives are allowed at all is decided only in Validating.
+            If Me.Text.IndexOf(NegativeSign) >= 0 AndAlso Me.SelectedText.IndexOf(NegativeSign) < 0 Then e.Handled = True
         Else
             If e.KeyChar = vbBack Then Exit Sub
+            ' Ctrl+A, Ctrl+C, Ctrl+V and Ctrl+X select all, copy, paste and cut.
+            If e.KeyChar = ChrW(1) OrElse e.KeyChar = ChrW(3) OrElse e.KeyChar = ChrW(22) OrElse e.KeyChar = ChrW(24) Then Exit Sub
             ' Allow the space key if requested
             If m_AllowSpace AndAlso GroupSeparator <> " " AndAlso e.KeyChar = " "c Then Exit Sub
             ' Every other character is rejected, including letters. Space is also rejected unless

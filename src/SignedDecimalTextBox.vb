@@ -42,9 +42,10 @@ Public Class SignedDecimalTextBox
 
     Public ReadOnly Property DecimalValue() As Decimal
         Get
-            ' The sign is joined to the text, e.g. "-" and "12.34" give -12.34. This throws when
-            ' the text does not convert, e.g. when it is empty.
-            Return CDec(Me.btnSign.Text & Me.txtDecimal.Text)
+            ' The sign is joined to the text, e.g. "-" and "12.34" give -12.34. The text always has
+            ' a "." point, whatever the culture. This throws when the text does not convert, e.g.
+            ' when it is empty.
+            Return Decimal.Parse(Me.btnSign.Text & Me.txtDecimal.Text, CultureInfo.InvariantCulture)
         End Get
     End Property
 
@@ -121,9 +122,10 @@ Public Class SignedDecimalTextBox
         If str.Length = 2 Then
             ' If user enters decimal number before entering anything later, compress it
             If Val(str(0)) = 0 Then str(0) = ""
-            ' A zero fraction is dropped. A backspace from "0.15" leaves "0.1", which becomes "1"
+            ' A zero fraction is dropped only when there is no whole part, so "1.000" becomes
+            ' "1000" and then "10.00". A backspace from "0.15" leaves "0.1", which becomes "1"
             ' and then "0.01".
-            If Val(str(1)) = 0 Then str(1) = ""
+            If str(0) = "" And Val(str(1)) = 0 Then str(1) = ""
             goodStr = str(0) & str(1)
         Else
             goodStr = Me.txtDecimal.Text

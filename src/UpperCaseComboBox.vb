@@ -14,6 +14,8 @@ Partial Public Class UpperCaseComboBox
     Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
         If Char.IsLower(e.KeyChar) Then
             Dim curPos As Integer = Me.SelectionStart
+            ' The selection is removed first so the typed character replaces it.
+            If Me.SelectionLength > 0 Then Me.SelectedText = ""
             ' Handled stops the lowercase key from also being inserted. Base KeyPress subscribers
             ' do not see these keys.
             Me.Text = Me.Text.Insert(curPos, Char.ToUpper(e.KeyChar).ToString)

@@ -68,6 +68,9 @@ Public Class DateTextBoxTests
             box.EnforceValidDate = True
             Assert.False(Enter(box, "31/13/2024"))
             Assert.Equal("", box.Text)
+            box.DateFormat = "ddMMyyyy"
+            Assert.False(Enter(box, "31/12/2024"))
+            Assert.Equal(-6, box.ErrorCode)
         End Using
     End Sub
 

@@ -8,6 +8,9 @@ Friend Module NumberKeys
             Assert.False(Press(box, ChrW(8)))
             Assert.True(Press(box, "a"c))
             Assert.True(Press(box, " "c))
+            For Each shortcut As Char In {ChrW(1), ChrW(3), ChrW(22), ChrW(24)}
+                Assert.False(Press(box, shortcut))
+            Next
             box.Text = "-1.5"
             Assert.True(Press(box, "."c))
             Assert.True(Press(box, "-"c))
@@ -107,6 +110,16 @@ Public Class SignedDecimalTextBoxTests
             box.DecimalPlaces = 3
             Type(text, "4"c)
             Assert.Equal(1.234D, box.DecimalValue)
+            box.DecimalPlaces = 2
+            box.DecimalText = ""
+            For Each key As Char In "1000"
+                Type(text, key)
+            Next
+            Assert.Equal("10.00", box.DecimalText)
+            Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+            Dim underCommaCulture As Decimal = box.DecimalValue
+            Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+            Assert.Equal(10D, underCommaCulture)
         End Using
     End Sub
 End Class

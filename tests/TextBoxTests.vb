@@ -50,6 +50,9 @@ Public Class UpperCaseTests
             Assert.True(Press(box, "b"c))
             Assert.Equal("ABC", box.Text)
             Assert.Equal(2, box.SelectionStart)
+            box.Select(0, 3)
+            Press(box, "z"c)
+            Assert.Equal("Z", box.Text)
         End Using
     End Sub
 End Class
