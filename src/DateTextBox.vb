@@ -139,7 +139,7 @@ Public Class DateTextBox
     ''' <summary>
     ''' Selecting everything on focus lets a new entry replace the old one.
     ''' </summary>
-    Private Sub DateTextBox2_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
+    Private Sub DateTextBox_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         Me.Select(0, Me.Text.Length)
     End Sub
 

@@ -82,7 +82,7 @@ Public Class DateTextBox2
         End Get
     End Property
 
-    Private Sub DateTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
+    Private Sub DateTextBox2_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         Dim strText As String = Trim(Me.Text)
         Me.Text = Trim(strText)
 

@@ -138,7 +138,7 @@ Public Class DecimalTextBox
     ''' is raised, so handlers see it empty. The message box is shown before clearing so it can
     ''' quote the entry.
     ''' </summary>
-    Private Sub NumericTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
+    Private Sub DecimalTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         Try
             If Me.Text = "" Then
                 Exit Sub

@@ -13,7 +13,7 @@ Public Class SortableListview
 
     ' This event handler enables sorting when 
     ' the header is clicked.
-    Private Sub ListView1_ColumnClick(ByVal sender As Object, _
+    Private Sub SortableListview_ColumnClick(ByVal sender As Object, _
        ByVal e As ColumnClickEventArgs) Handles MyBase.ColumnClick
 
         ' Columns must be added as ColHeader, or this cast throws.
