@@ -10,18 +10,17 @@ Public Class MultiLineTextBox
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         If Not Expanded Then
             OriginalHeight = Me.Size.Height()
-            Dim FontInPoints As Integer = CInt(Me.Font.Size())
             ' Rough line count. For example, 40 characters at 9 points in a width of 100 gives
             ' 3.6, which is capped at 3 with a scroll bar, so the box becomes 4 lines high.
-            Dim CharsPerLine As Single = Me.TextLength * Me.Font.Size() / Me.Width()
-            If CharsPerLine > 1 Then
+            Dim LineCount As Single = Me.TextLength * Me.Font.Size() / Me.Width()
+            If LineCount > 1 Then
                 Me.Multiline = True
                 Me.WordWrap = True
-                If CharsPerLine > 3 Then
-                    CharsPerLine = 3
+                If LineCount > 3 Then
+                    LineCount = 3
                     Me.ScrollBars = ScrollBars.Vertical
                 End If
-                Me.Size = New System.Drawing.Size(Me.Width(), OriginalHeight * Int(CharsPerLine + 1))
+                Me.Size = New System.Drawing.Size(Me.Width(), OriginalHeight * Int(LineCount + 1))
                 Expanded = True
             End If
         End If
