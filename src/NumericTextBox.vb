@@ -100,7 +100,7 @@ Partial Public Class NumericTextBox
         ' decides whether to set Handled.
         MyBase.OnKeyPress(e)
 
-        Dim cursor_pos As Integer
+        Dim DecimalPos As Integer
         Dim DecimalSeparator As String
         Dim GroupSeparator As String
         Dim KeyText As String
@@ -115,7 +115,7 @@ Partial Public Class NumericTextBox
         GroupSeparator = ni.NumberGroupSeparator
         NegativeSign = ni.NegativeSign
 
-        cursor_pos = -1
+        DecimalPos = -1
 
         KeyText = e.KeyChar.ToString
 
@@ -128,8 +128,8 @@ Partial Public Class NumericTextBox
         ' Only one decimal separator is accepted. A second one is rejected while the text already
         ' contains one outside the selection that the key replaces.
         If KeyText.Equals(DecimalSeparator) Then
-            cursor_pos = Me.Text.IndexOf(DecimalSeparator)
-            If cursor_pos >= 0 AndAlso Me.SelectedText.IndexOf(DecimalSeparator) < 0 Then e.Handled = True
+            DecimalPos = Me.Text.IndexOf(DecimalSeparator)
+            If DecimalPos >= 0 AndAlso Me.SelectedText.IndexOf(DecimalSeparator) < 0 Then e.Handled = True
         ElseIf KeyText.Equals(NegativeSign) Then
             ' The sign is accepted once, in any position, and replaces a selected one. Whether
             ' negatives are allowed at all is decided only in Validating.
@@ -203,7 +203,7 @@ Partial Public Class NumericTextBox
 
 
             Try
-                Dim foo As Decimal = Decimal.Parse(Me.Text)
+                Dim value As Decimal = Decimal.Parse(Me.Text)
                 OK = True
             Catch e As Exception
                 OK = False
@@ -235,11 +235,11 @@ Partial Public Class NumericTextBox
 
             If Me.Text = "" Then Exit Sub
 
-            Dim i As Decimal = Decimal.Parse(Me.Text)
+            Dim value As Decimal = Decimal.Parse(Me.Text)
 
             ' See if it's negative and we disallow the neg sign in this textbox
 
-            If i < 0 Then
+            If value < 0 Then
 
                 ' Negatives are shown red even when AllowNegative is set.
                 If Me.m_ShowNegativeNumbersInRed Then Me.ForeColor = Color.Red
