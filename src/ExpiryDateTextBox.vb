@@ -65,7 +65,7 @@ Public Class ExpiryDateTextBox
 
     Public ReadOnly Property ErrorCode() As Integer
         Get
-            Return (mErrorcode)
+            Return (mErrorCode)
         End Get
     End Property
 
@@ -81,11 +81,11 @@ Public Class ExpiryDateTextBox
     ''' </summary>
     Private Sub ExpiryDateTextBox_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Validating
         ' No Cancel will occur.
-        Dim intDay As String
-        Dim intMonth As String
-        Dim intYear As String
+        Dim strDay As String
+        Dim strMonth As String
+        Dim strYear As String
         Dim intValueLength As Integer
-        Dim ddmmmyyyy As Object
+        Dim datValue As Object
         Dim txtValue As String = Trim(Me.Text)
 
         Me.Text = Trim(txtValue)
@@ -114,18 +114,18 @@ Public Class ExpiryDateTextBox
                 mErrorMsg = txtValue & " is not an integer."
                 OnDateConversionError(New EventArgs())
             Else
-                ddmmmyyyy = DateAdd(DateInterval.Day, CDbl(txtValue), Now.Date)
-                Me.Text = Format(ddmmmyyyy, mDateFormat)
+                datValue = DateAdd(DateInterval.Day, CDbl(txtValue), Now.Date)
+                Me.Text = Format(datValue, mDateFormat)
                 mErrorMsg = txtValue & " converted to " & Me.Text & " using format '" & mDateFormat & "'."
-                mDateValue = ddmmmyyyy
+                mDateValue = datValue
             End If
         Else
             ' "9999" means no expiry and maps to MAX_DATE.
             If txtValue = "9999" Then
-                ddmmmyyyy = MAX_DATE
-                Me.Text = Format(ddmmmyyyy, mDateFormat)
+                datValue = MAX_DATE
+                Me.Text = Format(datValue, mDateFormat)
                 mErrorMsg = txtValue & " converted to " & Me.Text & " using format '" & mDateFormat & "'."
-                mDateValue = ddmmmyyyy
+                mDateValue = datValue
             Else
 
 
@@ -134,22 +134,22 @@ Public Class ExpiryDateTextBox
                 ' Four digits are read as MMYY and resolved to the month's last day. For example,
                 ' "0226" becomes 1 Feb 2026, then 1 Mar, then 28 Feb 2026.
                 If intValueLength = 4 And IsNumeric(txtValue) Then
-                    intMonth = txtValue.Substring(0, 2)
-                    intYear = txtValue.Substring(2, 2)
+                    strMonth = txtValue.Substring(0, 2)
+                    strYear = txtValue.Substring(2, 2)
                     Try
 
-                        ddmmmyyyy = New Date(intBaseYear + CInt(intYear), CInt(intMonth), 1)
-                        ddmmmyyyy = DateAdd(DateInterval.Month, 1.0, ddmmmyyyy)
-                        ddmmmyyyy = DateAdd(DateInterval.Day, -1, ddmmmyyyy)
+                        datValue = New Date(intBaseYear + CInt(strYear), CInt(strMonth), 1)
+                        datValue = DateAdd(DateInterval.Month, 1.0, datValue)
+                        datValue = DateAdd(DateInterval.Day, -1, datValue)
                     Catch ex As Exception
                         mErrorCode = -3
                         mErrorMsg = txtValue & " is not a valid date in the 'mmyy' format."
                         OnDateConversionError(New EventArgs())
                         Exit Sub
                     End Try
-                    Me.Text = Format(ddmmmyyyy, mDateFormat)
+                    Me.Text = Format(datValue, mDateFormat)
                     mErrorMsg = txtValue & " converted to " & Me.Text & " using format '" & mDateFormat & "'."
-                    mDateValue = ddmmmyyyy
+                    mDateValue = datValue
                 Else
                     ' Six or eight digits are split by mDateFormat, and the month-first layouts
                     ' take Case Else. This branch leaves Text as typed instead of reformatting it.
@@ -163,25 +163,25 @@ Public Class ExpiryDateTextBox
                         End Select
                         Select Case mDateFormat
                             Case "yyMMdd", "yyyyMMdd"
-                                intYear = txtValue.Substring(0, intYearLength)
-                                intMonth = txtValue.Substring(intYearLength, 2)
-                                intDay = txtValue.Substring(intYearLength + 2, 2)
+                                strYear = txtValue.Substring(0, intYearLength)
+                                strMonth = txtValue.Substring(intYearLength, 2)
+                                strDay = txtValue.Substring(intYearLength + 2, 2)
                             Case "ddMMyy", "ddMMyyyy"
-                                intDay = txtValue.Substring(0, 2)
-                                intMonth = txtValue.Substring(2, 2)
-                                intYear = txtValue.Substring(4, intYearLength)
+                                strDay = txtValue.Substring(0, 2)
+                                strMonth = txtValue.Substring(2, 2)
+                                strYear = txtValue.Substring(4, intYearLength)
                             Case Else
-                                intMonth = txtValue.Substring(0, 2)
-                                intDay = txtValue.Substring(2, 2)
-                                intYear = txtValue.Substring(4, intYearLength)
+                                strMonth = txtValue.Substring(0, 2)
+                                strDay = txtValue.Substring(2, 2)
+                                strYear = txtValue.Substring(4, intYearLength)
                         End Select
                         Try
                             ' For example, "251231" under yyMMdd becomes 31 Dec 2025 when the base
                             ' year is 2000.
                             If intYearLength = 2 Then
-                                ddmmmyyyy = New Date(intBaseYear + CInt(intYear), CInt(intMonth), CInt(intDay))
+                                datValue = New Date(intBaseYear + CInt(strYear), CInt(strMonth), CInt(strDay))
                             Else
-                                ddmmmyyyy = New Date(CInt(intYear), CInt(intMonth), CInt(intDay))
+                                datValue = New Date(CInt(strYear), CInt(strMonth), CInt(strDay))
                             End If
                         Catch exIn As Exception
                             mErrorCode = -4
@@ -190,20 +190,20 @@ Public Class ExpiryDateTextBox
                             Exit Sub
                         End Try
                         mErrorMsg = txtValue & " is a valid date."
-                        mDateValue = ddmmmyyyy
+                        mDateValue = datValue
                     Else
                         ' Anything else goes to CDate, which parses by the current culture.
                         Try
                             ' String is a product code, special note or non-date value.
-                            ddmmmyyyy = CDate(txtValue)
+                            datValue = CDate(txtValue)
                         Catch ex As Exception
                             mErrorCode = -5
                             mErrorMsg = txtValue & " cannot be converted to a valid date."
                             OnDateConversionError(New EventArgs())
                             Exit Sub
                         End Try
-                        mDateValue = ddmmmyyyy
-                        Me.Text = Format(ddmmmyyyy, mDateFormat)
+                        mDateValue = datValue
+                        Me.Text = Format(datValue, mDateFormat)
                         mErrorMsg = txtValue & " converted to " & Me.Text & " using format " & mDateFormat & "."
                     End If ' Is it a valid date.
                 End If 'mmyy
