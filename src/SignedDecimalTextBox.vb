@@ -117,16 +117,16 @@ Public Class SignedDecimalTextBox
     ''' </summary>
     Private Sub txtDecimal_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtDecimal.KeyUp
         'Format this length so it always has a fixed decimal point and place holders for front zeros.
-        Dim str As String() = Split(Me.txtDecimal.Text, ".")
+        Dim parts As String() = Split(Me.txtDecimal.Text, ".")
         Dim goodStr As String
-        If str.Length = 2 Then
+        If parts.Length = 2 Then
             ' If user enters decimal number before entering anything later, compress it
-            If Val(str(0)) = 0 Then str(0) = ""
+            If Val(parts(0)) = 0 Then parts(0) = ""
             ' A zero fraction is dropped only when there is no whole part, so "1.000" becomes
             ' "1000" and then "10.00". A backspace from "0.15" leaves "0.1", which becomes "1"
             ' and then "0.01".
-            If str(0) = "" And Val(str(1)) = 0 Then str(1) = ""
-            goodStr = str(0) & str(1)
+            If parts(0) = "" And Val(parts(1)) = 0 Then parts(1) = ""
+            goodStr = parts(0) & parts(1)
         Else
             goodStr = Me.txtDecimal.Text
         End If
